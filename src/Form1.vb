@@ -102,7 +102,6 @@ Public Class Form1
         TextBox1.Size = New Size(40 * Zm, 23 * Zm) : TextBox1.Font = ft
         TextBox2.Location = New Point(5 * Zm, 475 * Zm)
         TextBox2.Size = New Size(155 * Zm, 24 * Zm) : TextBox2.Font = ft3
-        ft.Dispose() : ft2.Dispose() : ft3.Dispose()
         GC.Collect() : GC.WaitForPendingFinalizers()  '不要なメモリー解放
     End Sub
     Private Sub Panel1_DragEnter(ByVal sender As System.Object, _
