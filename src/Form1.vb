@@ -118,9 +118,9 @@ Public Class Form1
         If InStr(Rdol(IFile(0), 5), ".") <> 0 And Rdol(IFile(0), 3) <> "jpg" Then Exit Sub
         SCdir = IFile(0)
         ' A dropped file stands for its folder, and Fname0 makes browsing start at that file.
-        If InStr(Rdol(SCdir, 4), ".") <> 0 Then SCdir = Mid(SCdir, 1, InStrRev(SCdir, "\") - 1)
+        If InStr(Rdol(SCdir, 4), ".") <> 0 Then SCdir = Mid(SCdir, 1, InStrRev(SCdir, Path.DirectorySeparatorChar) - 1)
         Fname0 = IFile(0)
-        Hozon = SCdir & "\DatePrint\" : TempF = SCdir & "\Temp.jpg"
+        Hozon = Path.Combine(SCdir, "DatePrint") & Path.DirectorySeparatorChar : TempF = Path.Combine(SCdir, "Temp.jpg")
         Call Get_file(SCdir)
     End Sub
     Private Sub Get_file(ByVal Scdir As String)
@@ -129,7 +129,7 @@ Public Class Form1
         Dim ps As IO.FileAttributes
         ' FName is 1-based and cleared, so FName(1) = "" marks a folder without photos; at most
         ' 1000 files fit.
-        Fis = DInfo.GetFiles("*.jpg") : Array.Clear(FName, 0, FName.Length)
+        Fis = Array.FindAll(DInfo.GetFiles(), Function(F) Rdol(F.Name, 4) = ".jpg") : Array.Clear(FName, 0, FName.Length)
         M = 1 : N = 0
         For Each Fi In Fis
             N = N + 1
@@ -195,7 +195,7 @@ Public Class Form1
         End If
         Gra.Dispose()
         If Rt = 0 Then myImage.Dispose()
-        Forg = Mid(Fnm, InStrRev(Fnm, "\") + 1)
+        Forg = Mid(Fnm, InStrRev(Fnm, Path.DirectorySeparatorChar) + 1)
         Label2.Text = Forg
         Label3.Text = "サイズ" & Str(W) & " x" & Str(H)
         GC.Collect() : GC.WaitForPendingFinalizers()  '不要なメモリー解放
@@ -503,7 +503,7 @@ hell:
         Else
             Exit Sub
         End If
-        Dim Path As String = System.Environment.CurrentDirectory & "\Readme.txt"
+        Dim Path As String = System.IO.Path.Combine(System.Environment.CurrentDirectory, "Readme.txt")
         If System.IO.File.Exists(Path) = True Then
             System.Diagnostics.Process.Start(Path)
         Else
@@ -551,7 +551,7 @@ hell:
     ''' that moment.
     ''' </summary>
     Private Sub Chg_Name()
-        Dim S As Integer, Stm As String = "", FH As String = SCdir & "\DateName\"
+        Dim S As Integer, Stm As String = "", FH As String = Path.Combine(SCdir, "DateName") & Path.DirectorySeparatorChar
         If Directory.Exists(FH) Then
         Else
             Directory.CreateDirectory(FH)

@@ -40,5 +40,77 @@ Friend Class Driver
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Form.Close() : Form.Dispose() : Application.DoEvents()
+        For Each Dir As String In Made
+            IO.Directory.Delete(Dir, True)
+        Next
+        Made.Clear()
+    End Sub
+
+    Private Shared ReadOnly Made As New List(Of String)
+
+    ''' <summary>Makes dark photos without EXIF in a new folder, each with its own last write time.</summary>
+    Public Shared Function Photos(ByVal W As Integer, ByVal H As Integer, ByVal ParamArray Names() As String) As String
+        Dim Dir As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName().Replace(".", ""))
+        IO.Directory.CreateDirectory(Dir) : Made.Add(Dir)
+        For i As Integer = 0 To Names.Length - 1
+            Using Bmp As New Bitmap(W, H), G As Graphics = Graphics.FromImage(Bmp)
+                G.Clear(Color.FromArgb(40, 40, 20 * i))
+                Dim Rnd As New Random(i)
+                For k As Integer = 1 To 200
+                    G.DrawLine(New Pen(Color.FromArgb(Rnd.Next(60), Rnd.Next(60), Rnd.Next(60)), 3), Rnd.Next(W), Rnd.Next(H), Rnd.Next(W), Rnd.Next(H))
+                Next
+                Bmp.Save(IO.Path.Combine(Dir, Names(i)), Imaging.ImageFormat.Jpeg)
+            End Using
+            IO.File.SetLastWriteTime(IO.Path.Combine(Dir, Names(i)), New Date(2021, 3, 4 + i, 5, 6, 7))
+        Next
+        Return Dir
+    End Function
+
+    ''' <summary>Copies photo.jpg, a 320x240 photo with make, model and dates in its EXIF, into Dir.</summary>
+    Public Shared Function WithExif(ByVal Dir As String, ByVal ParamArray Names() As String) As String
+        For Each Name As String In Names
+            IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "photo.jpg"), IO.Path.Combine(Dir, Name))
+        Next
+        Return Dir
+    End Function
+
+    ''' <summary>The brightest red where the stamp is drawn, the lower right of a dark photo.</summary>
+    Public Shared Function StampLight(ByVal P As Bitmap) As Integer
+        Dim Best As Integer = 0
+        For y As Integer = P.Height * 0.9 To P.Height - 1
+            For x As Integer = P.Width * 0.75 To P.Width - 1
+                Best = Math.Max(Best, P.GetPixel(x, y).R)
+            Next
+        Next
+        Return Best
+    End Function
+End Class
+
+''' <summary>
+''' Answers the program's modal message boxes from a timer on the form's thread, pressing Yes (or
+''' OK) or No in turn, and keeps each box's text.
+''' </summary>
+Friend Class Boxes
+    Implements IDisposable
+    Public ReadOnly Texts As New List(Of String)
+    Private ReadOnly Answers As Queue(Of Boolean), Seen As New HashSet(Of Form)
+    Private WithEvents Clock As New Timer With {.Interval = 50}
+
+    Public Sub New(ByVal ParamArray Yes() As Boolean)
+        Answers = New Queue(Of Boolean)(Yes) : Clock.Start()
+    End Sub
+
+    Private Sub Clock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Clock.Tick
+        For Each Box As Form In Application.OpenForms
+            If Box.GetType().Name <> "MessageBoxForm" OrElse Not Seen.Add(Box) Then Continue For
+            Texts.Add(Box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Box))
+            Dim Yes As Boolean = Answers.Count = 0 OrElse Answers.Dequeue()
+            Box.Controls.OfType(Of Button)().First(Function(B) B.Text = "OK" OrElse B.Text = If(Yes, "Yes", "No")).PerformClick()
+            Exit For
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Clock.Dispose()
     End Sub
 End Class
