@@ -313,9 +313,9 @@ Public Class Form1
                 If 31 < S And S < 3265 Then myImage = Re_Size(myImage, S)
                 Dim QL As Integer = Get_Qulity(FName(i))
                 Call Image_Save(myImage, Hozon & Forg, QL) : myImage.Dispose()
-                ' A zero offset rewrites the date tags without shifting them, for sources that had
-                ' no EXIF date.
-                If NoEx(i) = 1 And CheckBox2.Checked = True Then Call Time_Chg(Hozon & Forg, Exdt - Exdt)
+                ' A zero offset writes the photo's date into the date tags, for sources that had no
+                ' EXIF date; Time_Chg reads it from the file time set just before.
+                If NoEx(i) = 1 And CheckBox2.Checked = True Then Call Date_Set(Hozon & Forg, Exdt) : Call Time_Chg(Hozon & Forg, Exdt - Exdt)
                 If S <> 0 And CheckBox2.Checked = True Then Call Set_Exif(FName(i), Hozon & Forg)
                 ' Unresized copies with Exif unchecked are re-encoded to drop their metadata.
                 If S = 0 And CheckBox2.Checked = False Then Call Del_Exif(Hozon & Forg)
@@ -351,7 +351,7 @@ Public Class Form1
                 M = i : Call Get_Picture(FName(i), IRO(C(i)), 1)
                 If S <> 0 Then myImage = Re_Size(myImage, S)
                 Call Image_Save(myImage, Hozon & Forg, NumericUpDown1.Value) : myImage.Dispose()
-                If NoEx(i) = 1 And CheckBox2.Checked = True Then Call Time_Chg(Hozon & Forg, Exdt - Exdt)
+                If NoEx(i) = 1 And CheckBox2.Checked = True Then Call Date_Set(Hozon & Forg, Exdt) : Call Time_Chg(Hozon & Forg, Exdt - Exdt)
                 If S <> 0 And CheckBox2.Checked = True Then Call Set_Exif(FName(i), Hozon & Forg)
                 If S = 0 And CheckBox2.Checked = False Then Call Del_Exif(Hozon & Forg)
                 Call Date_Set(Hozon & Forg, Exdt)
