@@ -157,11 +157,12 @@ report_items (void *image, const char *path)
 	free (data);
 }
 
-GpStatus
-GdipLoadImageFromFile (const uint16_t *file, void **image)
+/* Loads through the libgdiplus function of that name, then reports the items as GDI+ does. */
+static GpStatus
+load (const char *name, const uint16_t *file, void **image)
 {
-	GpStatus (*load) (const uint16_t *, void **) = real ("GdipLoadImageFromFile");
-	GpStatus status = load (file, image);
+	GpStatus (*real_load) (const uint16_t *, void **) = real (name);
+	GpStatus status = real_load (file, image);
 	if (status == 0) {
 		char *path = utf8 (file);
 		report_items (*image, path);
@@ -171,16 +172,15 @@ GdipLoadImageFromFile (const uint16_t *file, void **image)
 }
 
 GpStatus
+GdipLoadImageFromFile (const uint16_t *file, void **image)
+{
+	return load ("GdipLoadImageFromFile", file, image);
+}
+
+GpStatus
 GdipCreateBitmapFromFile (const uint16_t *file, void **bitmap)
 {
-	GpStatus (*create) (const uint16_t *, void **) = real ("GdipCreateBitmapFromFile");
-	GpStatus status = create (file, bitmap);
-	if (status == 0) {
-		char *path = utf8 (file);
-		report_items (*bitmap, path);
-		free (path);
-	}
-	return status;
+	return load ("GdipCreateBitmapFromFile", file, bitmap);
 }
 
 /* The image's property items as an EXIF block, "Exif\0\0" first; NULL when there are none. */
