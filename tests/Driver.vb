@@ -87,25 +87,24 @@ Friend Class Driver
 End Class
 
 ''' <summary>
-''' Answers the program's modal message boxes from a timer on the form's thread, pressing Yes (or
-''' OK) or No in turn, and keeps each box's text.
+''' Answers the program's modal message boxes from a timer on the form's thread, pressing Yes or
+''' OK, and keeps each box's text.
 ''' </summary>
 Friend Class Boxes
     Implements IDisposable
     Public ReadOnly Texts As New List(Of String)
-    Private ReadOnly Answers As Queue(Of Boolean), Seen As New HashSet(Of Form)
+    Private ReadOnly Seen As New HashSet(Of Form)
     Private WithEvents Clock As New Timer With {.Interval = 50}
 
-    Public Sub New(ByVal ParamArray Yes() As Boolean)
-        Answers = New Queue(Of Boolean)(Yes) : Clock.Start()
+    Public Sub New()
+        Clock.Start()
     End Sub
 
     Private Sub Clock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Clock.Tick
         For Each Box As Form In Application.OpenForms
             If Box.GetType().Name <> "MessageBoxForm" OrElse Not Seen.Add(Box) Then Continue For
             Texts.Add(Box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Box))
-            Dim Yes As Boolean = Answers.Count = 0 OrElse Answers.Dequeue()
-            Box.Controls.OfType(Of Button)().First(Function(B) B.Text = "OK" OrElse B.Text = If(Yes, "Yes", "No")).PerformClick()
+            Box.Controls.OfType(Of Button)().First(Function(B) B.Text = "OK" OrElse B.Text = "Yes").PerformClick()
             Exit For
         Next
     End Sub
