@@ -127,9 +127,9 @@ Public Class Form1
         Dim DInfo As New IO.DirectoryInfo(Scdir)
         Dim Fi As IO.FileInfo, Fis As IO.FileInfo() '指定ｶﾚﾝﾄﾌｫﾙﾀﾞ内のファイル情報
         Dim ps As IO.FileAttributes
-        ' FName is 1-based and cleared, so FName(1) = "" marks a folder without photos; at most
-        ' 1000 files fit.
-        Fis = Array.FindAll(DInfo.GetFiles(), Function(F) Rdol(F.Name, 4) = ".jpg") : Array.Clear(FName, 0, FName.Length)
+        ' FName is 1-based and made anew with one spare entry, so FName(1) = "" marks a folder
+        ' without photos.
+        Fis = Array.FindAll(DInfo.GetFiles(), Function(F) Rdol(F.Name, 4) = ".jpg") : ReDim FName(Fis.Length + 1), C(Fis.Length + 1), NoEx(Fis.Length + 1)
         M = 1 : N = 0
         For Each Fi In Fis
             N = N + 1
@@ -144,7 +144,7 @@ Public Class Form1
         Next
         If FName(1) = "" Then
             MessageBox.Show("画像フォルダーをドロップして下さい。")
-            Label9.Visible = False : PictureBox1.Image = Nothing : Exit Sub
+            Label9.Visible = False : PictureBox1.Image = Nothing : Wake = 0 : Exit Sub
         End If
         Label9.Visible = True
         If Rdol(FName(1), 4) = ".jpg" Then Call Get_Picture(FName(M), IRO(C(M)), 0)
@@ -194,7 +194,8 @@ Public Class Form1
             PictureBox1.Image = Re_Size(bmp, S2)
         End If
         Gra.Dispose()
-        If Rt = 0 Then myImage.Dispose()
+        ' Disposing myImage drops any pending quarter turns, so the next turn reloads the file.
+        If Rt = 0 Then myImage.Dispose() : RR = 0
         Forg = Mid(Fnm, InStrRev(Fnm, Path.DirectorySeparatorChar) + 1)
         Label2.Text = Forg
         Label3.Text = "サイズ" & Str(W) & " x" & Str(H)
@@ -256,15 +257,15 @@ Public Class Form1
                 ExDate = System.Text.Encoding.ASCII.GetString(Pi.Value)
                 ExDate = ExDate.Trim(Chr(0))
                 If Len(ExDate) < 17 Then Exit For
-                Dt0 = DateTime.ParseExact(ExDate, "yyyy:MM:dd HH:mm:ss", Nothing)
+                DateTime.TryParseExact(ExDate, "yyyy:MM:dd HH:mm:ss", Nothing, Globalization.DateTimeStyles.None, Dt0)
                 Exit For
             End If
         Next
         pnnt.Dispose()
         Mk = Mk1 & " " & Mk2
         If Mk = " " Then Mk = "情報が有りません"
-        ' An unset Date formats as 010101_000000, so this catches a missing or too short date tag
-        ' and falls back to the file's last write time.
+        ' An unset Date formats as 010101_000000, so this catches a missing, too short or unreadable
+        ' date tag and falls back to the file's last write time.
         If Format(Dt0, "yyMMdd_HHmmss") = "010101_000000" Then
             Dt0 = System.IO.File.GetLastWriteTime(Fnm)
             ExDate = Format(Dt0, "yyyy:MM:dd HH:mm:ss")
@@ -316,9 +317,9 @@ Public Class Form1
                 ' A zero offset writes the photo's date into the date tags, for sources that had no
                 ' EXIF date; Time_Chg reads it from the file time set just before.
                 If NoEx(i) = 1 And CheckBox2.Checked = True Then Call Date_Set(Hozon & Forg, Exdt) : Call Time_Chg(Hozon & Forg, Exdt - Exdt)
-                If S <> 0 And CheckBox2.Checked = True Then Call Set_Exif(FName(i), Hozon & Forg)
+                If S <> 0 And CheckBox2.Checked = True Then Call Set_Exif(FName(i), Hozon & Forg, QL)
                 ' Unresized copies with Exif unchecked are re-encoded to drop their metadata.
-                If S = 0 And CheckBox2.Checked = False Then Call Del_Exif(Hozon & Forg)
+                If S = 0 And CheckBox2.Checked = False Then Call Del_Exif(Hozon & Forg, QL)
                 ' Must come last: each earlier step replaces the file through File_Exch, which
                 ' would leave the swap time on it.
                 Call Date_Set(Hozon & Forg, Exdt)
@@ -352,8 +353,8 @@ Public Class Form1
                 If S <> 0 Then myImage = Re_Size(myImage, S)
                 Call Image_Save(myImage, Hozon & Forg, NumericUpDown1.Value) : myImage.Dispose()
                 If NoEx(i) = 1 And CheckBox2.Checked = True Then Call Date_Set(Hozon & Forg, Exdt) : Call Time_Chg(Hozon & Forg, Exdt - Exdt)
-                If S <> 0 And CheckBox2.Checked = True Then Call Set_Exif(FName(i), Hozon & Forg)
-                If S = 0 And CheckBox2.Checked = False Then Call Del_Exif(Hozon & Forg)
+                If S <> 0 And CheckBox2.Checked = True Then Call Set_Exif(FName(i), Hozon & Forg, NumericUpDown1.Value)
+                If S = 0 And CheckBox2.Checked = False Then Call Del_Exif(Hozon & Forg, NumericUpDown1.Value)
                 Call Date_Set(Hozon & Forg, Exdt)
                 TextBox2.Text = "変更保存 " & Str(i) & " /" & Str(N)
                 Application.DoEvents()
@@ -363,8 +364,8 @@ Public Class Form1
         TextBox2.Visible = False : Save = 0 : M = MK : Call Get_Picture(FName(M), IRO(C(M)), 0)
     End Sub
     Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged
-        ' Wake stays 0 until the first photo is shown, so events raised while the form loads
-        ' redraw nothing.
+        ' Wake stays 0 until the first photo is shown, and again after a folder without photos, so
+        ' events raised while the form loads redraw nothing.
         If Wake = 1 Then Call Get_Picture(FName(M), IRO(C(M)), 0)
     End Sub
     Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
@@ -435,7 +436,7 @@ hell0:
         encoderParameters.Param(0) = encoderParameter
         Img.Save(File, jpgCodec, encoderParameters)
     End Sub
-    Private Sub Set_Exif(ByVal File1 As String, ByVal File2 As String)
+    Private Sub Set_Exif(ByVal File1 As String, ByVal File2 As String, ByVal Q As Long)
         Dim bmpOK As New Bitmap(File1)
         Dim bmpItg As New Bitmap(File2)
         Dim Nd As Date
@@ -445,7 +446,7 @@ hell0:
             If Pitem.Id = 36867 And Pitem.Type = 2 Then
                 Dim Memo As String = System.Text.Encoding.ASCII.GetString(Pitem.Value)
                 Memo = Memo.Trim(Chr(0))
-                Nd = DateTime.ParseExact(Memo, "yyyy:MM:dd HH:mm:ss", Nothing)
+                DateTime.TryParseExact(Memo, "yyyy:MM:dd HH:mm:ss", Nothing, Globalization.DateTimeStyles.None, Nd)
             End If
         Next
         If Format(Nd, "yyMMdd_HHmmss") = "010101_000000" Then Nd = System.IO.File.GetLastWriteTime(File1)
@@ -453,7 +454,7 @@ hell0:
         On Error GoTo hell
         Set_GPS(Nd, bmpItg, 1)
 hell:
-        bmpItg.Save(TempF, System.Drawing.Imaging.ImageFormat.Jpeg)
+        Call Image_Save(bmpItg, TempF, Q)
         bmpOK.Dispose() : bmpItg.Dispose()
         Call File_Exch(File2, TempF)
     End Sub
@@ -495,7 +496,7 @@ hell:
         TextBox2.Visible = False : CheckBox3.Visible = False
         Exit Sub
 hell:
-        MessageBox.Show("時刻を正しく入力して下さい。")
+        GPR = 1 : MessageBox.Show("時刻を正しく入力して下さい。")
         TextBox2.Text = Format(Exdt, "yyyy/MM/dd HH:mm:ss")
     End Sub
     Private Sub PictureBox1_doubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.DoubleClick
@@ -510,11 +511,11 @@ hell:
             MessageBox.Show("添付のReadme.txtを[写真日付追加]と同じ場所に配置してください")
         End If
     End Sub
-    Private Sub Del_Exif(ByVal File2 As String)
+    Private Sub Del_Exif(ByVal File2 As String, ByVal Q As Long)
         ' Saving a new Bitmap built from the image drops the metadata; TempF is used because File2
         ' stays open until imga is disposed.
         Dim imga As Image = Image.FromFile(File2), bmpItg As New Bitmap(imga)
-        bmpItg.Save(TempF, System.Drawing.Imaging.ImageFormat.Jpeg)
+        Call Image_Save(bmpItg, TempF, Q)
         imga.Dispose() : bmpItg.Dispose()
         Call File_Exch(File2, TempF)
     End Sub
@@ -525,7 +526,7 @@ hell:
             If Pitem.Id = 36867 And Pitem.Type = 2 Then
                 Dim Memo As String = System.Text.Encoding.ASCII.GetString(Pitem.Value)
                 Memo = Memo.Trim(Chr(0))
-                Dt0 = DateTime.ParseExact(Memo, "yyyy:MM:dd HH:mm:ss", Nothing)
+                DateTime.TryParseExact(Memo, "yyyy:MM:dd HH:mm:ss", Nothing, Globalization.DateTimeStyles.None, Dt0)
                 Exit For
             End If
         Next
@@ -540,8 +541,8 @@ hell:
         Pi.Id = 36868 : bmp.SetPropertyItem(Pi) 'デジタル化日時
         Set_GPS(Dt1, bmp, GPR)
         ' GDI+ keeps the source locked while bmp is open, so the result goes to TempF and
-        ' File_Exch swaps it in after Dispose.
-        bmp.Save(TempF, System.Drawing.Imaging.ImageFormat.Jpeg) : bmp.Dispose()
+        ' File_Exch swaps it in after Dispose. It is saved at a quality no larger than the file.
+        myImage = bmp : Call Image_Save(bmp, TempF, Get_Qulity(Fnm)) : bmp.Dispose()
         ' If the swap failed, the file times are left alone.
         If File_Exch(Fnm, TempF) = 1 Then Exit Sub
         Call Date_Set(Fnm, Dt1)
@@ -569,6 +570,8 @@ Hell:       S4 = Format(Dt, "yyMMdd_HHmmss")
             System.IO.File.Copy(FName(S), FH & S4, True)
             Application.DoEvents() : Call Date_Set(FH & S4, Dt)
         Next
+        ' Get_Date sets Exdt, so it is set back to the shown photo's date.
+        Exdt = Get_Date(FName(M))
     End Sub
     Private Sub Set_GPS(ByVal Edt As Date, ByVal bmp As Bitmap, Optional ByVal GP As Integer = 0)
         If GP = 0 Then Exit Sub
@@ -669,10 +672,10 @@ OO:     Image_Save(myImage, TempF, Fz) : FS = Get_FSize(TempF)
     ''' <summary>
     ''' Replaces the embedded thumbnail (20507) with a 160-px copy, or 320 px at quality 30 when the
     ''' chosen quality is 50 or less, and sets Orientation (274) and ThumbnailOrientation (20521) to
-    ''' 1 because the pixels are already turned.
+    ''' 1 because the pixels are already turned. The file is saved again at the quality Qs given.
     ''' </summary>
     Private Sub Thumbnail(ByVal File As String, Optional ByVal Qs As Integer = 75)
-        Dim Img As Image = Image.FromFile(File), S As Integer = 160
+        Dim Img As Image = Image.FromFile(File), S As Integer = 160, Q As Integer = Qs
         Qs = Qs - 9 : If Qs < 75 Then Qs = 75
         If NumericUpDown1.Value <= 50 Then Qs = 30
         If NumericUpDown1.Value <= 50 Then S = 320
@@ -686,7 +689,7 @@ OO:     Image_Save(myImage, TempF, Fz) : FS = Get_FSize(TempF)
         PI.Len = PI.Value.Length : bmp.SetPropertyItem(PI)
         PI.Id = 20521 : bmp.SetPropertyItem(PI)
         Img.Dispose()
-        bmp.Save(TempF, System.Drawing.Imaging.ImageFormat.Jpeg) : bmp.Dispose()
+        Call Image_Save(bmp, TempF, Q) : bmp.Dispose()
         Call File_Exch("Thum.jpg") : Call File_Exch(File, TempF)
     End Sub
     Public Shared Function ImageToByteArray(ByVal img As Image) As Byte()

@@ -74,6 +74,24 @@ Friend Class Driver
         Return Dir
     End Function
 
+    ''' <summary>Copies photo.jpg into Dir with an original date of zeros, as some cameras write, and the given file time.</summary>
+    Public Shared Function Zeros(ByVal Dir As String, ByVal Name As String, ByVal Time As Date) As String
+        Using Img As New Bitmap(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "photo.jpg"))
+            Dim P As Imaging.PropertyItem = Img.GetPropertyItem(36867)
+            P.Value = System.Text.Encoding.ASCII.GetBytes("0000:00:00 00:00:00" & vbNullChar) : Img.SetPropertyItem(P)
+            Img.Save(IO.Path.Combine(Dir, Name), Imaging.ImageFormat.Jpeg)
+        End Using
+        IO.File.SetLastWriteTime(IO.Path.Combine(Dir, Name), Time)
+        Return Dir
+    End Function
+
+    ''' <summary>The first value of a JPEG's luminance quantisation table: 3 at quality 90, 8 at 75.</summary>
+    Public Shared Function Luma(ByVal File As String) As Integer
+        Using Img As New Bitmap(File)
+            Return BitConverter.ToUInt16(Img.GetPropertyItem(20624).Value, 0)
+        End Using
+    End Function
+
     ''' <summary>The brightest red where the stamp is drawn, the lower right of a dark photo.</summary>
     Public Shared Function StampLight(ByVal P As Bitmap) As Integer
         Dim Best As Integer = 0

@@ -23,6 +23,12 @@ Public Class LoadTests
             Assert.Equal("ACME Cam 1", D.Ctl("Label1").Text)
             Assert.Equal(New Date(2020, 5, 6, 7, 8, 9), D.Field("Exdt"))
             Assert.Equal(IO.Path.Combine(Dir, "DatePrint") & IO.Path.DirectorySeparatorChar, D.Field("Hozon"))
+            Dim Many As String = Driver.Photos(100, 100, "0.jpg")
+            For i As Integer = 1 To 1000
+                IO.File.Copy(IO.Path.Combine(Many, "0.jpg"), IO.Path.Combine(Many, i & ".jpg"))
+            Next
+            D.Drop(Many)
+            Assert.Equal(1001, D.Field("N"))
         End Using
     End Sub
 
@@ -34,9 +40,12 @@ Public Class LoadTests
             D.Drop(IO.Path.Combine(Dir, "notes.txt"))
             Assert.Empty(B.Texts)
             Assert.Null(D.Field("SCdir"))
+            D.Drop(Driver.Photos(400, 300, "a.jpg"))
             D.Drop(Dir)
             Assert.Equal({"画像フォルダーをドロップして下さい。"}, B.Texts)
             Assert.False(D.Ctl("Label9").Visible)
+            ' With no photo left to show, the date check box redraws nothing.
+            CType(D.Ctl("CheckBox1"), CheckBox).Checked = False
         End Using
     End Sub
 

@@ -16,6 +16,11 @@ Public Class SaveTests
                 End Using
                 Assert.Equal(IO.File.GetLastWriteTime(IO.Path.Combine(Dir, Name)), IO.File.GetLastWriteTime(Saved))
             Next
+            ' Unresized copies lose their Exif at the chosen quality.
+            D.Ctl("TextBox1").Text = ""
+            CType(D.Ctl("NumericUpDown1"), NumericUpDown).Value = 90
+            CType(D.Ctl("Button4"), Button).PerformClick()
+            Assert.Equal(3, Driver.Luma(IO.Path.Combine(Dir, "DatePrint", "a.jpg")))
         End Using
     End Sub
 
