@@ -557,6 +557,8 @@ hell:
         Else
             Directory.CreateDirectory(FH)
         End If
+        ' Get_Date sets Exdt, so the shown photo's date is kept and set back after the loop.
+        Dim Ex0 As Date = Exdt
         For S = 1 To N
             Dim Dt As Date, S4 As String
             Dt = Get_Date(FName(S))
@@ -570,8 +572,7 @@ Hell:       S4 = Format(Dt, "yyMMdd_HHmmss")
             System.IO.File.Copy(FName(S), FH & S4, True)
             Application.DoEvents() : Call Date_Set(FH & S4, Dt)
         Next
-        ' Get_Date sets Exdt, so it is set back to the shown photo's date.
-        Exdt = Get_Date(FName(M))
+        Exdt = Ex0
     End Sub
     Private Sub Set_GPS(ByVal Edt As Date, ByVal bmp As Bitmap, Optional ByVal GP As Integer = 0)
         If GP = 0 Then Exit Sub

@@ -66,17 +66,20 @@ Friend Class Driver
         Return Dir
     End Function
 
-    ''' <summary>Copies photo.jpg, a 320x240 photo with make, model and dates in its EXIF, into Dir.</summary>
+    ''' <summary>photo.jpg, a 320x240 photo with make, model and dates in its EXIF, saved at quality 90.</summary>
+    Public Shared ReadOnly Sample As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "photo.jpg")
+
+    ''' <summary>Copies Sample into Dir under each name.</summary>
     Public Shared Function WithExif(ByVal Dir As String, ByVal ParamArray Names() As String) As String
         For Each Name As String In Names
-            IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "photo.jpg"), IO.Path.Combine(Dir, Name))
+            IO.File.Copy(Sample, IO.Path.Combine(Dir, Name))
         Next
         Return Dir
     End Function
 
     ''' <summary>Copies photo.jpg into Dir with an original date of zeros, as some cameras write, and the given file time.</summary>
     Public Shared Function Zeros(ByVal Dir As String, ByVal Name As String, ByVal Time As Date) As String
-        Using Img As New Bitmap(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "photo.jpg"))
+        Using Img As New Bitmap(Sample)
             Dim P As Imaging.PropertyItem = Img.GetPropertyItem(36867)
             P.Value = System.Text.Encoding.ASCII.GetBytes("0000:00:00 00:00:00" & vbNullChar) : Img.SetPropertyItem(P)
             Img.Save(IO.Path.Combine(Dir, Name), Imaging.ImageFormat.Jpeg)

@@ -37,7 +37,7 @@ Public Class ExifTests
 
     <Fact>
     Public Sub TimeCorrectionShiftsEveryPhotoThenNamesCopiesByDate()
-        Dim Zeroed As New Date(2021, 3, 6, 5, 0, 0), Before As Integer = Driver.Luma(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "photo.jpg"))
+        Dim Zeroed As New Date(2021, 3, 6, 5, 0, 0), Before As Integer = Driver.Luma(Driver.Sample)
         Dim Dir As String = Driver.Zeros(Driver.WithExif(Driver.Photos(400, 300, "c.jpg"), "a.jpg", "b.jpg"), "z.jpg", Zeroed)
         Using D As New Driver(), B As New Boxes()
             D.Drop(Dir)
@@ -94,7 +94,7 @@ Public Class ExifTests
             End Using
             Assert.Equal(Taken, IO.File.GetLastWriteTime(Photo))
             Assert.True(New IO.FileInfo(Photo).Length - Tag(20507).Value.Length <= Before * 1.02)
-            Assert.InRange(Driver.Luma(Photo), 1, Driver.Luma(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "photo.jpg")))
+            Assert.InRange(Driver.Luma(Photo), 1, Driver.Luma(Driver.Sample))
             ' A redraw after a turn drops the turn, and the next click starts again from the file.
             D.ClickLabel("Label9")
             CType(D.Ctl("CheckBox1"), CheckBox).Checked = False
