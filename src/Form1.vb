@@ -334,7 +334,7 @@ Public Class Form1
             Call Get_Picture(FName(M), IRO(C(M)), 1)
             For i = 1 To 17
                 Dim MSz As Integer = (i + 3) * 5
-                Fs = Forg : Fs = "Test_" & Mid(Str(MSz), 2) & ".jpg"
+                Fs = "Test_" & Mid(Str(MSz), 2) & ".jpg"
                 Call Image_Save(myImage, Hozon & Fs, MSz)
                 Application.DoEvents()
                 ST = ST & MSz.ToString("D3") & "  " & Get_FSize(Hozon & Fs).ToString("N0") & KAI
@@ -421,7 +421,6 @@ hell0:
     End Function
 
     Private Sub Image_Save(ByVal Img As System.Drawing.Image, ByVal File As String, ByVal Q As Long)
-        Dim qualityParam As Long = Q '品質指定　0は品質最低、100は最高
         Dim jpgCodec As System.Drawing.Imaging.ImageCodecInfo = Nothing
         For Each codec As System.Drawing.Imaging.ImageCodecInfo In
         System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
@@ -431,7 +430,7 @@ hell0:
             End If
         Next
         Dim qualityEncoder As System.Drawing.Imaging.Encoder = System.Drawing.Imaging.Encoder.Quality
-        Dim encoderParameter As New System.Drawing.Imaging.EncoderParameter(qualityEncoder, qualityParam)
+        Dim encoderParameter As New System.Drawing.Imaging.EncoderParameter(qualityEncoder, Q) '品質指定　0は品質最低、100は最高
         Dim encoderParameters As New System.Drawing.Imaging.EncoderParameters(1)
         encoderParameters.Param(0) = encoderParameter
         Img.Save(File, jpgCodec, encoderParameters)
@@ -440,7 +439,6 @@ hell0:
         Dim bmpOK As New Bitmap(File1)
         Dim bmpItg As New Bitmap(File2)
         Dim Nd As Date
-        Dim pi As Imaging.PropertyItem = bmpItg.PropertyItems(0)
         For Each Pitem As Imaging.PropertyItem In bmpOK.PropertyItems
             bmpItg.SetPropertyItem(Pitem)
             If Pitem.Id = 36867 And Pitem.Type = 2 Then
@@ -634,7 +632,7 @@ OO:     Image_Save(myImage, TempF, Fz) : FS = Get_FSize(TempF)
         Call File_Exch(TempF) : Return Fz
     End Function
     Private Function Get_FSize(ByVal Fnm As String) As Long
-        Dim fi As New System.IO.FileInfo(Fnm), F As Long = fi.Length : Return F
+        Return New System.IO.FileInfo(Fnm).Length
     End Function
     Private Sub Label9_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Label9.Click
         Select Case e.Button
@@ -664,9 +662,7 @@ OO:     Image_Save(myImage, TempF, Fz) : FS = Get_FSize(TempF)
     End Sub
     Private Function MBox_YN(ByVal M As String, ByVal C As String) As Integer
         Dim r As Integer = 0
-        Dim msg As String = M, cap As String = C
-        Dim btn As MessageBoxButtons = MessageBoxButtons.YesNo
-        Dim result As DialogResult = MessageBox.Show(msg, cap, btn)
+        Dim result As DialogResult = MessageBox.Show(M, C, MessageBoxButtons.YesNo)
         If result = Windows.Forms.DialogResult.Yes Then r = 1
         Return r
     End Function
@@ -724,7 +720,6 @@ hell:   If Fd <> "" Then System.IO.File.Delete(Fd)
     ''' </summary>
     Private Shared Function Rdol(ByVal RT As String, ByVal MS As Integer) As String
         RT = Mid(RT, Len(RT) + 1 - MS)
-        Dim ST As String = RT.ToLower
-        Return ST
+        Return RT.ToLower
     End Function
 End Class
