@@ -237,8 +237,8 @@ Public Class Form1
     ''' </summary>
     Private Function Get_Date(ByVal Fnm As String, Optional ByRef Mk As String = "", Optional ByRef P As Integer = 0) As Date
         Dim Mk1 As String = "", Mk2 As String = "", Dt0 As Date
-        Dim pnnt As New Bitmap(Fnm)
-        For Each Pi As Imaging.PropertyItem In pnnt.PropertyItems
+        Dim bmp As New Bitmap(Fnm)
+        For Each Pi As Imaging.PropertyItem In bmp.PropertyItems
             If Mk <> "" Then
                 If Pi.Id = 271 And Pi.Type = 2 Then
                     Dim Memo As String = System.Text.Encoding.ASCII.GetString(Pi.Value)
@@ -261,7 +261,7 @@ Public Class Form1
                 Exit For
             End If
         Next
-        pnnt.Dispose()
+        bmp.Dispose()
         Mk = Mk1 & " " & Mk2
         If Mk = " " Then Mk = "情報が有りません"
         ' An unset Date formats as 010101_000000, so this catches a missing, too short or unreadable
@@ -307,12 +307,12 @@ Public Class Form1
         Q = NumericUpDown1.Value : S = Val(TextBox1.Text)
         ' Save 1 makes Get_Picture skip the preview during the batch.
         TextBox2.Visible = True : Save = 1
-        ' Quality 100 means matching each source's size through Get_Qulity, not encoding at 100.
+        ' Quality 100 means matching each source's size through Get_Quality, not encoding at 100.
         If Q = 100 Then
             For i = 1 To N
                 M = i : Call Get_Picture(FName(i), IRO(C(i)), 1)
                 If 31 < S And S < 3265 Then myImage = Re_Size(myImage, S)
-                Dim QL As Integer = Get_Qulity(FName(i))
+                Dim QL As Integer = Get_Quality(FName(i))
                 Call Image_Save(myImage, Hozon & Forg, QL) : myImage.Dispose()
                 ' A zero offset writes the photo's date into the date tags, for sources that had no
                 ' EXIF date; Time_Chg reads it from the file time set just before.
@@ -540,7 +540,7 @@ hell:
         Set_GPS(Dt1, bmp, GPR)
         ' GDI+ keeps the source locked while bmp is open, so the result goes to TempF and
         ' File_Exch swaps it in after Dispose. It is saved at a quality no larger than the file.
-        myImage = bmp : Call Image_Save(bmp, TempF, Get_Qulity(Fnm)) : bmp.Dispose()
+        myImage = bmp : Call Image_Save(bmp, TempF, Get_Quality(Fnm)) : bmp.Dispose()
         ' If the swap failed, the file times are left alone.
         If File_Exch(Fnm, TempF) = 1 Then Exit Sub
         Call Date_Set(Fnm, Dt1)
@@ -561,10 +561,10 @@ hell:
             Dim Dt As Date, S4 As String
             Dt = Get_Date(FName(S))
             If Format(Dt, "yyMMdd_HHmmss") = "010101_000000" Then Dt = System.IO.File.GetLastWriteTime(FName(S))
-Hell:       S4 = Format(Dt, "yyMMdd_HHmmss")
+TryName:    S4 = Format(Dt, "yyMMdd_HHmmss")
             ' Names must be unique: a clash with any earlier name in Stm moves this photo one
             ' second later until free.
-            If InStr(Stm, S4) <> 0 Then Dt = Dt.AddSeconds(1) : GoTo Hell
+            If InStr(Stm, S4) <> 0 Then Dt = Dt.AddSeconds(1) : GoTo TryName
             Stm = Stm & S4 : S4 = S4 & ".jpg" : Label2.Text = S4
             TextBox2.Text = "名前変更 " & Str(S) & " /" & Str(N)
             System.IO.File.Copy(FName(S), FH & S4, True)
@@ -609,7 +609,7 @@ Hell:       S4 = Format(Dt, "yyMMdd_HHmmss")
     ''' the size at quality 75, mapped to a start value; encoding then steps down one at a time from
     ''' five above it. myImage must already hold the image to be saved.
     ''' </summary>
-    Private Function Get_Qulity(ByVal Fil As String) As Integer
+    Private Function Get_Quality(ByVal Fil As String) As Integer
         Dim FSS As Integer = Get_FSize(Fil), FS As Integer
         Image_Save(myImage, TempF, 75) : FS = Get_FSize(TempF)
         Dim G As Double = FSS / FS, Fz As Integer
@@ -624,10 +624,10 @@ Hell:       S4 = Format(Dt, "yyMMdd_HHmmss")
         ' Allowed overshoot grows with quality: Fz 75 gives H = 1 + 0.5^5/10 ≈ 1.003, and encoding
         ' starts at 80.
         Dim H As Double = 1 + ((Fz - 25) / 100) ^ 5 / 10 : Fz = Fz + 5
-OO:     Image_Save(myImage, TempF, Fz) : FS = Get_FSize(TempF)
+TryQuality: Image_Save(myImage, TempF, Fz) : FS = Get_FSize(TempF)
         If FS > FSS * H Then
             ' Stops at 40 without encoding at 40.
-            Fz = Fz - 1 : If Fz > 40 Then GoTo OO
+            Fz = Fz - 1 : If Fz > 40 Then GoTo TryQuality
         End If
         Call File_Exch(TempF) : Return Fz
     End Function
@@ -648,7 +648,7 @@ OO:     Image_Save(myImage, TempF, Fz) : FS = Get_FSize(TempF)
                 If Int(RR / 4) = RR / 4 Then RR = 0 : Call Get_Picture(FName(M), IRO(C(M))) : Exit Sub
                 Dim Msg As Integer = MBox_YN("元ファイルを書き換えますか？", "回転画像保存")
                 If Msg = 1 Then
-                    Dim QL As Integer = Get_Qulity(FName(M)) : Call Image_Save(myImage, TempF, QL) : myImage.Dispose()
+                    Dim QL As Integer = Get_Quality(FName(M)) : Call Image_Save(myImage, TempF, QL) : myImage.Dispose()
                     If File_Exch(FName(M), TempF) = 1 Then Exit Sub
                     ' Thumbnail rewrites the file again, so file times are restored after it.
                     RR = 0 : Call Thumbnail(FName(M), QL) : Call Date_Set(FName(M), Exdt)
