@@ -25,8 +25,8 @@ Public Class Form1
         IRO(6) = "165,042,042" : IRO(7) = "256,000,000" '茶 無
         Location = New Point((Rect.Width - 701 * Zm) / 4, 50 * Zm)
         Zoom(1)
-        PictureBox1.Location = New Point(10 * Zm, 10 * Zm)
-        PictureBox1.Size = New Size(480 * Zm, 480 * Zm)
+        PictureBox1.Location = New Point(Px * Zm, Py * Zm)
+        PictureBox1.Size = New Size(Pw * Zm, Ph * Zm)
         Dim FileMK As New Bitmap(PictureBox1.Width, PictureBox1.Height) 'Bitmapを新規作成
         Dim gr As Graphics = Graphics.FromImage(FileMK) 'ImageオブジェクトのGraphicsオブジェクトを作成する 
         Dim ft As New Font("MS UI Gothic", 18 * Zm, Button1.Font.Style, GraphicsUnit.Pixel)
